@@ -186,10 +186,10 @@ Public Class ProgramTests
     <Fact>
     Public Sub Stop_ClosesThePort_WithTheUnfinishedBytes()
         StartMonitoring()
-        Send("80 01 01")
-        Threading.Thread.Sleep(200)
+        Send("80 01 01 01 40 03 02 01 35 00 80 01 01")
+        WaitForRows(2)
         Click("btnMonStart")
-        Assert.Equal(",ﾓﾆﾀｰ停止,,800101,", WaitForRows(2)(1))
+        Assert.Equal(",ﾓﾆﾀｰ停止,,800101,", WaitForRows(3)(2))
         Assert.Equal("<OFF>" & TITLE, OnUi(Function() m_frm.Text))
         Assert.Equal("モニター開始(&S)", OnUi(Function() Find(Of Button)("btnMonStart").Text))
     End Sub
