@@ -192,19 +192,25 @@ Public Class frmMain
                     ' This handler runs off the UI thread. If ReadByte returns -1, Convert.ToByte
                     ' throws, and the Catch below handles it.
                     bCrc = Convert.ToByte(comPort.ReadByte)
-                    BuildRxData(bCrc)
+                    ' The error and pin events run on their own threads and clear the collector
+                    ' under the same lock.
+                    SyncLock m_rxData
+                        BuildRxData(bCrc)
+                    End SyncLock
                 Next intCnt
             Catch ex As Exception
-                ShowMonStat("通信ｴﾗｰ", "受信ﾘｰﾄﾞ失敗", m_rxData.ToDumpString)
-                ShowMonStat(ex.Message)
-                ' 受信バッファをクリア
-                If (comPort.IsOpen) Then
-                    ' Both the driver buffer and the partial block are dropped, so the next block
-                    ' can only start at a fresh header.
-                    comPort.DiscardInBuffer()
-                End If
-                ' データ集積のクリア
-                m_rxData.Clear()
+                SyncLock m_rxData
+                    ShowMonStat("通信ｴﾗｰ", "受信ﾘｰﾄﾞ失敗", m_rxData.ToDumpString)
+                    ShowMonStat(ex.Message)
+                    ' 受信バッファをクリア
+                    If (comPort.IsOpen) Then
+                        ' Both the driver buffer and the partial block are dropped, so the next block
+                        ' can only start at a fresh header.
+                        comPort.DiscardInBuffer()
+                    End If
+                    ' データ集積のクリア
+                    m_rxData.Clear()
+                End SyncLock
             End Try
         End If
     End Sub
@@ -234,9 +240,11 @@ Public Class frmMain
                 msg = String.Format("<{0:X}h>", e.EventType)
         End Select
 
-        ShowMonStat("通信ｴﾗｰ", msg, m_rxData.ToDumpString)
-        ' データ集積のクリア
-        m_rxData.Clear()
+        SyncLock m_rxData
+            ShowMonStat("通信ｴﾗｰ", msg, m_rxData.ToDumpString)
+            ' データ集積のクリア
+            m_rxData.Clear()
+        End SyncLock
     End Sub
 
     ' データ受信(PinChanged)
@@ -248,9 +256,11 @@ Public Class frmMain
         Select Case e.EventType
             Case Ports.SerialPinChange.Break
                 ' シリアルポートの中断を検出
-                ShowMonStat("通信ｴﾗｰ", "ﾌﾞﾚｰｸ検出", m_rxData.ToDumpString)
-                ' データ集積のクリア
-                m_rxData.Clear()
+                SyncLock m_rxData
+                    ShowMonStat("通信ｴﾗｰ", "ﾌﾞﾚｰｸ検出", m_rxData.ToDumpString)
+                    ' データ集積のクリア
+                    m_rxData.Clear()
+                End SyncLock
                 If comPort.IsOpen Then
                     ' マシン・ステータスの生成（ビットフィールド)
                     statIndex = 0
@@ -290,10 +300,12 @@ Public Class frmMain
                         comPort.Close()
                         ' 画面項目の更新
                         BeginInvoke(New MethodInvoker(AddressOf UpdateMonItemView))
-                        ' モニター停止のメッセージ
-                        ShowMonStat("ﾓﾆﾀｰ停止", "ｹｰﾌﾞﾙ取外", m_rxData.ToDumpString)
-                        ' データ集積のクリア
-                        m_rxData.Clear()
+                        SyncLock m_rxData
+                            ' モニター停止のメッセージ
+                            ShowMonStat("ﾓﾆﾀｰ停止", "ｹｰﾌﾞﾙ取外", m_rxData.ToDumpString)
+                            ' データ集積のクリア
+                            m_rxData.Clear()
+                        End SyncLock
 
                         ' This dialog is shown from the event thread and blocks it until the user
                         ' closes it.
