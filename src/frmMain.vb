@@ -384,9 +384,9 @@ Public Class frmMain
         ' 旧選択設定を戻すもしくは先頭設定とする
         intIndex = -1
         If (strOldPort <> "") Then
-            ' FindString matches the start of an item, case-insensitively, and returns the first
+            ' FindStringExact matches a whole item, case-insensitively, and returns the first
             ' match in the sorted list.
-            intIndex = cmbMonPort.FindString(strOldPort)
+            intIndex = cmbMonPort.FindStringExact(strOldPort)
         End If
         If (intIndex >= 0) Then
             cmbMonPort.SelectedIndex = intIndex
