@@ -37,11 +37,11 @@ Public Class RxData
     ''' <summary>
     ''' Copies only the received bytes. The rest of the new buffer stays zero.
     ''' </summary>
-    Public Sub New(ByRef soc As RxData)
-        For i As Integer = 0 To soc.Length - 1
-            m_caBuffer(i) = soc.GetAt(i)
+    Public Sub New(ByRef source As RxData)
+        For i As Integer = 0 To source.Length - 1
+            m_caBuffer(i) = source.GetAt(i)
         Next
-        m_nLength = soc.Length
+        m_nLength = source.Length
     End Sub
     '----------------------------------------------------------------------------
     '-- Public Property

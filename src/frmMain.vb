@@ -15,18 +15,18 @@ Public Class frmMain
     '-------------------------------------------------------------------------------
     ' フォーム起動処理
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim slashIndex As Integer
+        Dim hyphenIndex As Integer
 
         ' フレーム・タイトル文字列の保存
         m_strTitle = Me.Text
         ' メッセージ表示用タイトルの生成
-        slashIndex = m_strTitle.IndexOf("-")
-        If (slashIndex < 0) Then
-            slashIndex = 0
+        hyphenIndex = m_strTitle.IndexOf("-")
+        If (hyphenIndex < 0) Then
+            hyphenIndex = 0
         End If
         ' Keeps the text after the first "-", trimmed. For " - ハンドセットアダプター通信モニター - VB2005",
         ' IndexOf gives 1, so the result is "ハンドセットアダプター通信モニター - VB2005".
-        m_strMsgTitle = m_strTitle.Substring(slashIndex + 1).Trim
+        m_strMsgTitle = m_strTitle.Substring(hyphenIndex + 1).Trim
 
         '通信パラメータの初期設定
         comPort.BaudRate = 1200     'ボーレート
@@ -181,7 +181,7 @@ Public Class frmMain
         ' 受信されたデータがあればすべて読み込む
         If (e.EventType = IO.Ports.SerialData.Chars) Then
             Dim byteNum As Integer
-            Dim bCrc As Byte
+            Dim cData As Byte
             Dim intCnt As Integer
 
             Try
@@ -191,11 +191,11 @@ Public Class frmMain
                 For intCnt = 0 To byteNum - 1
                     ' This handler runs off the UI thread. If ReadByte returns -1, Convert.ToByte
                     ' throws, and the Catch below handles it.
-                    bCrc = Convert.ToByte(comPort.ReadByte)
+                    cData = Convert.ToByte(comPort.ReadByte)
                     ' The error and pin events run on their own threads and clear the collector
                     ' under the same lock.
                     SyncLock m_rxData
-                        BuildRxData(bCrc)
+                        BuildRxData(cData)
                     End SyncLock
                 Next intCnt
             Catch ex As Exception
