@@ -5,7 +5,7 @@ Public Class RxData
     Public Enum BlockParaId As Byte
         BPID_CALLER_NUMBER = cParaNumber                        '発信者番号
         BPID_HIDDEN_REASON = cParaReason                        '非通知理由
-        BPID_DIAL_ALL = cParaDialIn                             'ダイヤルイン番号
+        BPID_DIAL_IN = cParaDialIn                              'ダイヤルイン番号
     End Enum
     '-- Constant Variables
     Public Const nIdHeader As Integer = 0                       '電文先頭(必ず0x80)

@@ -506,7 +506,7 @@ Public Class frmMain
                     strKind = "発信者番号"
                 Case RxData.BlockParaId.BPID_HIDDEN_REASON      '非通知理由
                     strKind = "非通知理由"
-                Case RxData.BlockParaId.BPID_DIAL_ALL           'ダイアルイン
+                Case RxData.BlockParaId.BPID_DIAL_IN            'ダイアルイン
                     strKind = "ﾀﾞｲﾔﾙｲﾝ"
                 Case Else
                     ' An unknown kind is shown as two hex digits, e.g. 5 gives "<05h>".
