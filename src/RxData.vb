@@ -120,7 +120,7 @@ Public Class RxData
             ' below 2 makes l negative and throws.
             If l > MsgLength - 2 Then l = MsgLength - 2
             ' The data starts at offset 8, so 8 + l bytes must already be received.
-            If l < 0 Or m_nLength < 8 + l Then Throw New IndexOutOfRangeException
+            If l < 0 Or m_nLength < nIdInformation + l Then Throw New IndexOutOfRangeException
             strData = System.Text.Encoding.GetEncoding("Shift_JIS").GetString(m_caBuffer, nIdInformation, l)
             Return strData
         End Get
@@ -129,12 +129,12 @@ Public Class RxData
         Get
             Dim l As Integer = ParaLength
             If l > MsgLength - 2 Then l = MsgLength - 2
-            If l < 0 Or m_nLength < 8 + l Then Throw New IndexOutOfRangeException
+            If l < 0 Or m_nLength < nIdInformation + l Then Throw New IndexOutOfRangeException
 
             ' When l is 0 this gives an empty array.
             Dim cba(l - 1) As Byte
             For i As Integer = 0 To l - 1
-                cba(i) = m_caBuffer(8 + i)
+                cba(i) = m_caBuffer(nIdInformation + i)
             Next
             Return cba
         End Get

@@ -535,7 +535,7 @@ Public Class frmMain
         Dim eStatus As RxData.StoreStatus
 
         ' ヘッダ検出
-        If cData = &H80 Then
+        If cData = RxData.cHeader Then
             ' Unless the collector reports Immediate, a header byte (&H80) drops any partial block
             ' and starts a new one. In Immediate state the same byte is passed to Add as ordinary
             ' data.
