@@ -113,7 +113,6 @@ Public Class RxData
     End Property
     Public ReadOnly Property InfoString() As String
         Get
-            Dim strData As String = ""
             Dim l As Integer = ParaLength
             ' MsgLength also counts the ParaKind and ParaLength bytes, so the data is capped at
             ' MsgLength - 2. With MsgLength 5 and ParaLength 9, 3 bytes are read. A MsgLength
@@ -121,8 +120,7 @@ Public Class RxData
             If l > MsgLength - 2 Then l = MsgLength - 2
             ' The data starts at offset 8, so 8 + l bytes must already be received.
             If l < 0 Or m_nLength < nIdInformation + l Then Throw New IndexOutOfRangeException
-            strData = System.Text.Encoding.GetEncoding("Shift_JIS").GetString(m_caBuffer, nIdInformation, l)
-            Return strData
+            Return System.Text.Encoding.GetEncoding("Shift_JIS").GetString(m_caBuffer, nIdInformation, l)
         End Get
     End Property
     Public ReadOnly Property InfoData() As Byte()
@@ -188,10 +186,7 @@ Public Class RxData
     ''' The index is not checked against Length. Only indices past the buffer throw.
     ''' </summary>
     Public Function GetAt(ByVal nID As Integer) As Byte
-        Dim c As Byte
-
-        c = m_caBuffer(nID)
-        Return c
+        Return m_caBuffer(nID)
     End Function
     '-- Reset
     Public Sub Clear()

@@ -425,7 +425,6 @@ Public Class frmMain
             ByVal strLine As String, ByVal strKind As String, ByVal strInfo As String, _
             ByVal strData As String, ByVal strSum As String)
         Dim listItem As ListViewItem
-        Dim nowTime As DateTime
 
         ' 対象のWindowハンドルが無い場合は終了
         If (lstMon.IsHandleCreated = False) Then
@@ -441,8 +440,7 @@ Public Class frmMain
         Loop
 
         If bDateTime Then
-            nowTime = DateTime.Now
-            listItem = lstMon.Items.Add(nowTime.ToString("yyyy/MM/dd HH:mm:ss"))
+            listItem = lstMon.Items.Add(DateTime.Now.ToString("yyyy/MM/dd HH:mm:ss"))
         Else
             listItem = lstMon.Items.Add("")
         End If
